@@ -1,7 +1,7 @@
 Option Explicit On
 Option Strict On
-Imports NASA.PROCNASA.DataAccess
-Imports NASA.PROCNASA.[GLOBAL]
+Imports LORVAVEX.PROCNASA.DataAccess
+Imports LORVAVEX.PROCNASA.[GLOBAL]
 
 Public NotInheritable Class MenuLevel
 	Private items() As MenuItem
@@ -307,7 +307,7 @@ Public NotInheritable Class MenuLevel
 	Public Function SaveItems() As Integer
 		Try
 
-			Dim sqlText As String = "" & Me.menuCode & "" & NASA.PROCNASA.[GLOBAL].gUsuario.Iniciales & ""
+			Dim sqlText As String = "" & Me.menuCode & "" & LORVAVEX.PROCNASA.[GLOBAL].gUsuario.Iniciales & ""
 			Dim nTables As Integer = Me.items.Length
 			Dim sqlText2 As String
 			For i As Integer = 1 To nTables
@@ -351,7 +351,7 @@ Public NotInheritable Class MenuLevel
 	Public Function InsertMenuEntry(ByVal LastPolId As Integer, ByVal bussinesEntityName As String, ByVal pTaula As Integer, ByVal pTaulaNom As String, ByVal pTipusTaula As Integer, ByVal pSeqColId As Integer) As Integer
 		Try
 
-			Dim status As Integer = SqlHelper.ExecuteNonQuery("" & Me.parentId & "" & Me.menuCode & "" & pTaula & "" & pTaulaNom & "" & pTipusTaula & vbCrLf & LastPolId & "" & NASA.PROCNASA.[GLOBAL].gUsuario.Iniciales & "" & bussinesEntityName & "" & pSeqColId & "", CONFIG.CONN_STRING_SIST)
+			Dim status As Integer = SqlHelper.ExecuteNonQuery("" & Me.parentId & "" & Me.menuCode & "" & pTaula & "" & pTaulaNom & "" & pTipusTaula & vbCrLf & LastPolId & "" & LORVAVEX.PROCNASA.[GLOBAL].gUsuario.Iniciales & "" & bussinesEntityName & "" & pSeqColId & "", CONFIG.CONN_STRING_SIST)
 			Return status
 
 		Catch expt As Exception

@@ -1,0 +1,55 @@
+-- Core tables of the program: users, their sessions, the licence row, and the tables MenuLevel.vb reads.
+CREATE TABLE IF NOT EXISTS TBL_USUARIOS (
+    ID INT AUTO_INCREMENT PRIMARY KEY,
+    Nivel INT,
+    Iniciales VARCHAR(20),
+    Login VARCHAR(50),
+    Password VARCHAR(100),
+    Nombre VARCHAR(100),
+    PositionCode VARCHAR(20),
+    GroupCode VARCHAR(20),
+    ADGuid VARCHAR(36)
+);
+
+-- One session per user: the terminal that holds it and when it was recorded (UserSession).
+CREATE TABLE IF NOT EXISTS TBL_SESIONES (
+    UserId INT PRIMARY KEY,
+    Terminal VARCHAR(100),
+    Inicio DATETIME
+);
+
+-- Licence row of an installation (CLS_LIC_LOCAL.ReadLicInfo). None ships.
+CREATE TABLE IF NOT EXISTS TBL_LICENCIA (
+    ObjectId VARCHAR(100) PRIMARY KEY,
+    isLibrary VARCHAR(20)
+);
+
+CREATE TABLE IF NOT EXISTS TBLCAMPANYES (
+    CAMPANYAID INT,
+    DESCRIPCIO VARCHAR(255),
+    MAXCOLORDER INT NULL,
+    MENUID INT,
+    CAMPANYANOM VARCHAR(255),
+    TITOL VARCHAR(255),
+    COLORDER INT NULL,
+    TIPUSEVENTOID INT NULL,
+    DATAINICIVIG DATETIME NULL
+);
+
+CREATE TABLE IF NOT EXISTS TBLCAMPANYACAMP (
+    TIPUSEVENTOID INT,
+    CAMPANYAID INT,
+    SEQCOLID INT,
+    MENUID INT,
+    DATAINICIVIG DATETIME NULL,
+    CAMPANYANOM VARCHAR(255)
+);
+
+CREATE TABLE IF NOT EXISTS DADESAMP (
+    POLISSAID INT,
+    CAMPANYAID INT
+);
+
+CREATE TABLE IF NOT EXISTS CampanyaQuestions (
+    CampanyaId INT
+);
