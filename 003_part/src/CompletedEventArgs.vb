@@ -20,79 +20,35 @@ Public Class BooleanCompletedEventArgs
 End Class
 
 Public Class EscribeXmlCompletedEventArgs
-    Inherits System.ComponentModel.AsyncCompletedEventArgs
-
-    Private ReadOnly results() As Object
+    Inherits BooleanCompletedEventArgs
 
     Public Sub New(ByVal results() As Object, ByVal exception As Exception, ByVal cancelled As Boolean, ByVal userState As Object)
-        MyBase.New(exception, cancelled, userState)
-        Me.results = results
+        MyBase.New(results, exception, cancelled, userState)
     End Sub
-
-    ''' <summary>The service's return value; throws if the call failed or was cancelled.</summary>
-    Public ReadOnly Property Result() As Boolean
-        Get
-            Me.RaiseExceptionIfNecessary()
-            Return CType(Me.results(0), Boolean)
-        End Get
-    End Property
 End Class
 
 Public Class EscribeXmlTempCompletedEventArgs
-    Inherits System.ComponentModel.AsyncCompletedEventArgs
-
-    Private ReadOnly results() As Object
+    Inherits BooleanCompletedEventArgs
 
     Public Sub New(ByVal results() As Object, ByVal exception As Exception, ByVal cancelled As Boolean, ByVal userState As Object)
-        MyBase.New(exception, cancelled, userState)
-        Me.results = results
+        MyBase.New(results, exception, cancelled, userState)
     End Sub
-
-    ''' <summary>The service's return value; throws if the call failed or was cancelled.</summary>
-    Public ReadOnly Property Result() As Boolean
-        Get
-            Me.RaiseExceptionIfNecessary()
-            Return CType(Me.results(0), Boolean)
-        End Get
-    End Property
 End Class
 
 Public Class ExisteRptCompletedEventArgs
-    Inherits System.ComponentModel.AsyncCompletedEventArgs
-
-    Private ReadOnly results() As Object
+    Inherits BooleanCompletedEventArgs
 
     Public Sub New(ByVal results() As Object, ByVal exception As Exception, ByVal cancelled As Boolean, ByVal userState As Object)
-        MyBase.New(exception, cancelled, userState)
-        Me.results = results
+        MyBase.New(results, exception, cancelled, userState)
     End Sub
-
-    ''' <summary>The service's return value; throws if the call failed or was cancelled.</summary>
-    Public ReadOnly Property Result() As Boolean
-        Get
-            Me.RaiseExceptionIfNecessary()
-            Return CType(Me.results(0), Boolean)
-        End Get
-    End Property
 End Class
 
 Public Class BorraXmlTempCompletedEventArgs
-    Inherits System.ComponentModel.AsyncCompletedEventArgs
-
-    Private ReadOnly results() As Object
+    Inherits BooleanCompletedEventArgs
 
     Public Sub New(ByVal results() As Object, ByVal exception As Exception, ByVal cancelled As Boolean, ByVal userState As Object)
-        MyBase.New(exception, cancelled, userState)
-        Me.results = results
+        MyBase.New(results, exception, cancelled, userState)
     End Sub
-
-    ''' <summary>The service's return value; throws if the call failed or was cancelled.</summary>
-    Public ReadOnly Property Result() As Boolean
-        Get
-            Me.RaiseExceptionIfNecessary()
-            Return CType(Me.results(0), Boolean)
-        End Get
-    End Property
 End Class
 
 Public Class StringCompletedEventArgs

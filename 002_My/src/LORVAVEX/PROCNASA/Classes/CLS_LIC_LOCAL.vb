@@ -30,9 +30,9 @@ Namespace LORVAVEX.PROCNASA.Classes
             End Try
         End Function
 
-        ''' <summary>Stand-in: always the failing code 0.</summary>
+        ''' <summary>Stand-in: always the failing code 3 (below 1 would skip the check, 1 and 2 only warn).</summary>
         Public Function ValidateLicInfo() As Integer
-            Return 0
+            Return 3
         End Function
 
         ''' <summary>Stand-in: always the refusing code 1.</summary>
