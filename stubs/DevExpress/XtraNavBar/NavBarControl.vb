@@ -4,7 +4,8 @@
 Namespace DevExpress.XtraNavBar
 
     ''' <summary>Shows every group as a header followed by its links (small image and caption).
-    ''' A left click on a link raises its item's LinkClicked.</summary>
+    ''' A left click on a link raises its item's LinkClicked; on a group header it makes the group
+    ''' active and switches the pane between collapsed and expanded.</summary>
     Public Class NavBarControl
         Inherits Control
         Implements ISupportInitialize
@@ -15,6 +16,7 @@ Namespace DevExpress.XtraNavBar
         Private ReadOnly _tip As New ToolTip()
         Private _tipText As String = String.Empty
         Private _activeGroup As NavBarGroup
+        Private _collapsedWidth As Integer
 
         Public Sub New()
             SetStyle(ControlStyles.AllPaintingInWmPaint Or ControlStyles.OptimizedDoubleBuffer Or ControlStyles.UserPaint Or ControlStyles.ResizeRedraw, True)
@@ -128,7 +130,23 @@ Namespace DevExpress.XtraNavBar
                 hit.Link.PerformClick()
             ElseIf hit.Group IsNot Nothing Then
                 ActiveGroup = hit.Group
+                OptionsNavPane.NavPaneState = If(OptionsNavPane.NavPaneState = NavPaneState.Collapsed, NavPaneState.Expanded, NavPaneState.Collapsed)
             End If
+        End Sub
+
+        ''' <summary>A width given while collapsed is the collapsed width.</summary>
+        Protected Overrides Sub OnSizeChanged(e As EventArgs)
+            If OptionsNavPane IsNot Nothing AndAlso OptionsNavPane.NavPaneState = NavPaneState.Collapsed Then _collapsedWidth = Width
+            MyBase.OnSizeChanged(e)
+        End Sub
+
+        Friend Sub ApplyPaneState()
+            If OptionsNavPane.NavPaneState = NavPaneState.Expanded Then
+                Width = OptionsNavPane.ExpandedWidth
+            ElseIf _collapsedWidth > 0 Then
+                Width = _collapsedWidth
+            End If
+            Invalidate()
         End Sub
 
         Protected Overrides Sub OnMouseMove(e As MouseEventArgs)

@@ -286,14 +286,14 @@ Namespace DevExpress.XtraNavBar
         Public Property ExpandButtonMode As Utils.Controls.ExpandButtonMode = Utils.Controls.ExpandButtonMode.Normal
         Public Property ExpandedWidth As Integer = 180
 
-        ''' <summary>Kept only; the control is drawn at the width it was given in either state.</summary>
+        ''' <summary>Collapsed, the pane has the width it was given; expanded, ExpandedWidth.</summary>
         Public Property NavPaneState As NavPaneState
             Get
                 Return _state
             End Get
             Set(value As NavPaneState)
                 _state = value
-                _navBar.Invalidate()
+                _navBar.ApplyPaneState()
             End Set
         End Property
     End Class

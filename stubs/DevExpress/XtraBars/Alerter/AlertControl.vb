@@ -51,13 +51,6 @@ Namespace DevExpress.XtraBars.Alerter
 
         Public ReadOnly Property Buttons As New AlertButtonCollection()
 
-        ''' <summary>The alert windows now open, oldest first.</summary>
-        Public ReadOnly Property OpenAlerts As ReadOnlyCollection(Of AlertWindow)
-            Get
-                Return _open.AsReadOnly()
-            End Get
-        End Property
-
         Public Sub Show(owner As Form, info As AlertInfo)
             Dim window As New AlertWindow(Me, info)
             Dim area As Rectangle
@@ -85,7 +78,7 @@ Namespace DevExpress.XtraBars.Alerter
         End Sub
     End Class
 
-    ''' <summary>One popped-up alert: caption and text on a borderless window.</summary>
+    ''' <summary>One popped-up alert: caption and text on a borderless window above the program's windows.</summary>
     Public Class AlertWindow
         Inherits Form
 
@@ -97,6 +90,7 @@ Namespace DevExpress.XtraBars.Alerter
             Me.Info = info
             FormBorderStyle = FormBorderStyle.None
             ShowInTaskbar = False
+            TopMost = True
             StartPosition = FormStartPosition.Manual
             Size = New Size(280, 90)
             BackColor = SystemColors.Info

@@ -3,8 +3,8 @@ Imports LORVAVEX.MINETRA.CoreFoundation.Estuder.EntityObjects
 Namespace LORVAVEX.MINETRA.WinForms.eBook
 
     ''' <summary>
-    ''' New or edited shortcut of the signed-in user: a caption, a description, and either a menu
-    ''' option or a program path. OK saves it and GetUserShortcut returns it; Cancel returns Nothing.
+    ''' New or edited shortcut of the signed-in user: a caption, a description and one of the
+    ''' user's menu options. OK saves it and GetUserShortcut returns it; Cancel returns Nothing.
     ''' </summary>
     Public Class ShortcutEditorForm
         Inherits Form
@@ -12,8 +12,6 @@ Namespace LORVAVEX.MINETRA.WinForms.eBook
         Private CaptionTextBox As TextBox
         Private DescriptionTextBox As TextBox
         Private MenuOptionComboBox As ComboBox
-        Private ProgramTextBox As TextBox
-        Private WithEvents BrowseButton As Button
         Private WithEvents OkButton As Button
         Private saved_shortcut As ShortcutInfo
 
@@ -28,15 +26,12 @@ Namespace LORVAVEX.MINETRA.WinForms.eBook
             Me.DescriptionTextBox = New TextBox With {.Name = "DescriptionTextBox", .Location = New Point(110, 40), .Width = 260}
             Me.MenuOptionComboBox = New ComboBox With {.Name = "MenuOptionComboBox", .Location = New Point(110, 68), .Width = 260,
                 .DropDownStyle = ComboBoxStyle.DropDownList, .DisplayMember = "Value"}
-            Me.ProgramTextBox = New TextBox With {.Name = "ProgramTextBox", .Location = New Point(110, 96), .Width = 226}
-            Me.BrowseButton = New Button With {.Name = "BrowseButton", .Text = "...", .Location = New Point(340, 95), .Width = 30}
-            Me.OkButton = New Button With {.Name = "OkButton", .Text = "Aceptar", .Location = New Point(214, 132), .Width = 75}
-            Dim btnCancel As New Button With {.Name = "CancelButton", .Text = "Cancelar", .Location = New Point(295, 132), .Width = 75, .DialogResult = DialogResult.Cancel}
+            Me.OkButton = New Button With {.Name = "OkButton", .Text = "Aceptar", .Location = New Point(214, 104), .Width = 75}
+            Dim btnCancel As New Button With {.Name = "CancelButton", .Text = "Cancelar", .Location = New Point(295, 104), .Width = 75, .DialogResult = DialogResult.Cancel}
             Me.Controls.Add(New Label With {.Text = "Nombre:", .Location = New Point(12, 15), .AutoSize = True})
             Me.Controls.Add(New Label With {.Text = "Descripción:", .Location = New Point(12, 43), .AutoSize = True})
             Me.Controls.Add(New Label With {.Text = "Opción de menú:", .Location = New Point(12, 71), .AutoSize = True})
-            Me.Controls.Add(New Label With {.Text = "Programa:", .Location = New Point(12, 99), .AutoSize = True})
-            Me.Controls.AddRange(New Control() {Me.CaptionTextBox, Me.DescriptionTextBox, Me.MenuOptionComboBox, Me.ProgramTextBox, Me.BrowseButton, Me.OkButton, btnCancel})
+            Me.Controls.AddRange(New Control() {Me.CaptionTextBox, Me.DescriptionTextBox, Me.MenuOptionComboBox, Me.OkButton, btnCancel})
             Me.AcceptButton = Me.OkButton
             Me.CancelButton = btnCancel
             Me.Text = "Acceso directo"
@@ -45,7 +40,7 @@ Namespace LORVAVEX.MINETRA.WinForms.eBook
             Me.MinimizeBox = False
             Me.ShowInTaskbar = False
             Me.StartPosition = FormStartPosition.Manual
-            Me.ClientSize = New Size(384, 168)
+            Me.ClientSize = New Size(384, 140)
         End Sub
 
         ''' <summary>The shortcut saved by OK, or Nothing.</summary>
@@ -54,7 +49,7 @@ Namespace LORVAVEX.MINETRA.WinForms.eBook
         End Function
 
         ''' <summary>
-        ''' Fills the menu options (the options under a menu, not the menus themselves) and the
+        ''' Fills the options of the user's menu (the options under a menu, not the menus themselves) and the
         ''' fields of the shortcut being edited, and places the form at DisplayLocation.
         ''' </summary>
         Protected Overrides Sub OnLoad(ByVal e As EventArgs)
@@ -66,18 +61,16 @@ Namespace LORVAVEX.MINETRA.WinForms.eBook
                     Me.Location = Me.DisplayLocation
                 End If
 
-                Me.MenuOptionComboBox.Items.Add(New KeyValuePair(Of Integer, String)(0, "(Ninguna: programa)"))
-                For Each row As DataRow In New LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer.CLS_MENU().GetMenu().Rows
+                For Each row As DataRow In New LORVAVEX.MINETRA.CoreFoundation.Estuder.BusinessLayer.CLS_MENU().GetMenuForUser(LORVAVEX.PROCNASA.GLOBAL.gUsuario).Rows
                     If Not IsDBNull(row("ID_Padre")) AndAlso CInt(row("ID_Padre")) <> 0 Then
                         Me.MenuOptionComboBox.Items.Add(New KeyValuePair(Of Integer, String)(CInt(row("ID_Menu")), row("Opción").ToString.Trim))
                     End If
                 Next
-                Me.MenuOptionComboBox.SelectedIndex = 0
+                If Me.MenuOptionComboBox.Items.Count > 0 Then Me.MenuOptionComboBox.SelectedIndex = 0
 
                 If Not Me.UserShortcut Is Nothing Then
                     Me.CaptionTextBox.Text = Me.UserShortcut.WinApiName
                     Me.DescriptionTextBox.Text = Me.UserShortcut.Description
-                    Me.ProgramTextBox.Text = Me.UserShortcut.ExePath
                     For i As Integer = 0 To Me.MenuOptionComboBox.Items.Count - 1
                         If DirectCast(Me.MenuOptionComboBox.Items(i), KeyValuePair(Of Integer, String)).Key = Me.UserShortcut.GetMenuId Then
                             Me.MenuOptionComboBox.SelectedIndex = i
@@ -90,33 +83,20 @@ Namespace LORVAVEX.MINETRA.WinForms.eBook
             MyBase.OnLoad(e)
         End Sub
 
-        Private Sub BrowseButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BrowseButton.Click
-            Try
-                Using dlg As New OpenFileDialog
-                    dlg.Filter = "Programas (*.exe)|*.exe|Todos los archivos (*.*)|*.*"
-                    If dlg.ShowDialog(Me) = DialogResult.OK Then
-                        Me.ProgramTextBox.Text = dlg.FileName
-                    End If
-                End Using
-            Catch ex As Exception
-                MessageBox.Show(String.Format("No se pudo seleccionar el programa: {0}", ex.Message))
-            End Try
-        End Sub
-
         ''' <summary>
-        ''' A menu option chosen makes a menu shortcut; otherwise the program path is required.
+        ''' The name and a menu option are required.
         ''' </summary>
         Private Sub OkButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles OkButton.Click
             Try
-                Dim menu_id As Integer = DirectCast(Me.MenuOptionComboBox.SelectedItem, KeyValuePair(Of Integer, String)).Key
                 If Me.CaptionTextBox.Text.Trim = String.Empty Then
                     MessageBox.Show("Escriba el nombre del acceso directo")
                     Return
                 End If
-                If menu_id <= 0 AndAlso Me.ProgramTextBox.Text.Trim = String.Empty Then
-                    MessageBox.Show("Elija una opción de menú o un programa")
+                If Me.MenuOptionComboBox.SelectedItem Is Nothing Then
+                    MessageBox.Show("Elija una opción de menú")
                     Return
                 End If
+                Dim menu_id As Integer = DirectCast(Me.MenuOptionComboBox.SelectedItem, KeyValuePair(Of Integer, String)).Key
 
                 Dim shortcut As ShortcutInfo = Me.UserShortcut
                 If shortcut Is Nothing Then
@@ -127,7 +107,6 @@ Namespace LORVAVEX.MINETRA.WinForms.eBook
                     .WinApiName = Me.CaptionTextBox.Text.Trim
                     .Description = Me.DescriptionTextBox.Text.Trim
                     .ButtonName = Me.CaptionTextBox.Text.Trim
-                    .ExePath = If(menu_id > 0, String.Empty, Me.ProgramTextBox.Text.Trim)
                 End With
                 shortcut.Save(LORVAVEX.PROCNASA.GLOBAL.gUsuario.Login)
 
