@@ -58,8 +58,14 @@ Public Class CoreTests
             Assert.Equal({11, 12}, level.GetItems().Select(Function(item) item.GetMenuInfo().MenuId))
             Assert.Equal({"Uno", "Dos"}, level.GetNames())
             Assert.Equal({1, 1}, {level.GetSecondaryCount(), level.GetTertiaryCount()})
+
+            ' RemoveItem deletes only the given row of its own campaign.
+            TestDb.Exec("INSERT INTO DADESAMP (POLISSAID, CAMPANYAID) VALUES (1, 99101), (2, 99101), (1, 99102)")
+            Assert.Equal(1, level.RemoveItem(1))
+            Assert.Equal({"2 99101", "1 99102"}, TestDb.Query("SELECT CONCAT(POLISSAID, ' ', CAMPANYAID) FROM DADESAMP WHERE CAMPANYAID IN (99101, 99102) ORDER BY CAMPANYAID").Rows.Cast(Of DataRow)().Select(Function(r) CStr(r(0))))
         Finally
             TestDb.Exec("DELETE FROM TBLCAMPANYES WHERE CAMPANYAID = 99101")
+            TestDb.Exec("DELETE FROM DADESAMP WHERE CAMPANYAID IN (99101, 99102)")
         End Try
     End Sub
 

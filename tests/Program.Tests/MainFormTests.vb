@@ -61,10 +61,7 @@ Public Class MainFormTests
             group.ItemLinks(0).PerformClick()
             Assert.True(WaitForFile(), "the shortcut's option did not run")
             Assert.Equal(1, LogCount(MOVIMIENTO_MENU, "%: MFT Atajo"))
-            ' Right click on the second link, then Borrar.
-            Dim bar = Part(Of DevExpress.XtraNavBar.NavBarControl)(form, "UserShortcutNavBarControl")
-            Dim y = Enumerable.Range(0, bar.Height).First(Function(i) bar.CalcHitInfo(New Drawing.Point(5, i)).Link Is group.ItemLinks(1))
-            Raise(bar, "OnMouseUp", New MouseEventArgs(MouseButtons.Right, 1, 5, y, 0))
+            RightClick(form, group.ItemLinks(1))
             WithDialogs(Sub() Part(Of ToolStripMenuItem)(form, "BorrarToolStripMenuItem").PerformClick())
             Part(Of ContextMenuStrip)(form, "MenuConextMenuStrip").Close()
             Assert.Equal({"MFT Atajo"}, TestDb.Query("SELECT WinApiName FROM TBL_ACCESOS_DIRECTOS WHERE Login = 'mft_login'").Rows.Cast(Of DataRow).Select(Function(r) r(0)))
@@ -177,10 +174,11 @@ Public Module MainFormRig
     End Sub
 
     Private Sub Clean()
-        Const USER As String = "(SELECT ID FROM TBL_USUARIOS WHERE Login = 'mft_login')"
-        For Each statement As String In {"TBL_MENU WHERE ID_Menu BETWEEN 9800 AND 9899", "TBL_PERMISOS WHERE GroupCode = 'MFTGRP'",
+        Const USER As String = "(SELECT ID FROM TBL_USUARIOS WHERE Login LIKE 'mft%')"
+        For Each statement As String In {"TBL_MENU WHERE ID_Menu BETWEEN 9800 AND 9899", "TBL_PERMISOS WHERE GroupCode LIKE 'MFTGRP%'",
                 "TBL_RIBBON WHERE ID_Menu BETWEEN 9800 AND 9899", "TBL_ACCESOS_DIRECTOS WHERE Login = 'mft_login'", "TBL_PRODUCTOS WHERE ProgramCode = 'MFTPROD'",
-                "TBL_BITACORA WHERE ID_Usuario IN " & USER, "TBL_SESIONES WHERE UserId IN " & USER, "TBL_USUARIOS WHERE Login = 'mft_login'"}
+                "TBL_PROYECTOS WHERE Id BETWEEN 9800 AND 9899", "TBL_PROYECTO_PERMISOS WHERE ProjectId BETWEEN 9800 AND 9899", "TBL_VERSION WHERE EstuderVersion = 98",
+                "TBL_ALERTAS WHERE Titulo = 'MFT Alerta'", "TBL_BITACORA WHERE ID_Usuario IN " & USER, "TBL_SESIONES WHERE UserId IN " & USER, "TBL_USUARIOS WHERE Login LIKE 'mft%'"}
             TestDb.Exec("DELETE FROM " & statement)
         Next
         If IO.Directory.Exists(Folder) Then IO.Directory.Delete(Folder, True)
@@ -223,13 +221,21 @@ Public Module MainFormRig
         control.GetType().GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(control, {args})
     End Sub
 
+    ''' <summary>Right click on a link of the shortcut pane, which opens its context menu.</summary>
+    Public Sub RightClick(ByVal form As MainForm, ByVal link As DevExpress.XtraNavBar.NavBarItemLink)
+        Dim bar = Part(Of DevExpress.XtraNavBar.NavBarControl)(form, "UserShortcutNavBarControl")
+        Dim y = Enumerable.Range(0, bar.Height).First(Function(i) bar.CalcHitInfo(New Drawing.Point(5, i)).Link Is link)
+        Raise(bar, "OnMouseUp", New MouseEventArgs(MouseButtons.Right, 1, 5, y, 0))
+    End Sub
+
     Public Sub Press(ByVal form As MainForm, ByVal key As Keys)
         Raise(form, "OnKeyDown", New KeyEventArgs(key))
     End Sub
 
-    ''' <summary>Runs action while a timer hands each dialog it opens to answer, or closes it.</summary>
+    ''' <summary>Runs action while a timer hands each dialog it opens to answer, or closes it. An answer
+    ''' may nest a WithDialogs for the dialogs that its own clicks open.</summary>
     Public Sub WithDialogs(ByVal action As Action, Optional ByVal answer As Action(Of Form) = Nothing)
-        Dim seen As New HashSet(Of Form)
+        Dim seen As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form)())
         Dim timer As New Timer With {.Interval = 100}
         AddHandler timer.Tick, Sub()
             Dim dialog = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso Not TypeOf f Is MainForm AndAlso Not seen.Contains(f))
