@@ -49,7 +49,7 @@ Namespace LORVAVEX.MINETRA.WinForms.eBook
         End Function
 
         ''' <summary>
-        ''' Fills the options of the user's menu (the options under a menu, not the menus themselves) and the
+        ''' Fills the user's menu options (the options under a menu, not the menus themselves) and the
         ''' fields of the shortcut being edited, and places the form at DisplayLocation.
         ''' </summary>
         Protected Overrides Sub OnLoad(ByVal e As EventArgs)
