@@ -256,10 +256,15 @@ Public Module MainFormRig
     ''' <summary>Answers the grid dialog: edit its table, then Save and Close.</summary>
     Public Function Grid(ByVal edit As Action(Of DataTable)) As Action(Of Form)
         Return Sub(dialog)
-            edit(DirectCast(DirectCast(dialog.Controls.Find("Grid", True)(0), DataGridView).DataSource, DataTable))
-            DirectCast(dialog.Controls.Find("SaveButton", True)(0), Button).PerformClick()
-            DirectCast(dialog.Controls.Find("CloseButton", True)(0), Button).PerformClick()
+            edit(DirectCast(Find(Of DataGridView)(dialog, "Grid").DataSource, DataTable))
+            Find(Of Button)(dialog, "SaveButton").PerformClick()
+            Find(Of Button)(dialog, "CloseButton").PerformClick()
         End Sub
+    End Function
+
+    ''' <summary>The control of that name anywhere inside parent.</summary>
+    Public Function Find(Of T As Control)(ByVal parent As Control, ByVal name As String) As T
+        Return DirectCast(parent.Controls.Find(name, True)(0), T)
     End Function
 
     Public Function AllControls(ByVal parent As Control) As IEnumerable(Of Control)

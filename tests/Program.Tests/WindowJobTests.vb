@@ -17,10 +17,6 @@ Public Class WindowJobTests
         End Sub
     End Function
 
-    Private Shared Function Find(Of T As Control)(ByVal parent As Control, ByVal name As String) As T
-        Return DirectCast(parent.Controls.Find(name, True)(0), T)
-    End Function
-
     Private Shared Sub SetPassword(ByVal login As String, ByVal password As String)
         TestDb.Exec("UPDATE TBL_USUARIOS SET Password = @p1 WHERE Login = @p0", login, password)
         [GLOBAL].gUsuario.Password = password
