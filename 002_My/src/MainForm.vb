@@ -1432,7 +1432,7 @@ Public NotInheritable Class MainForm
                     RemoveHandler .AlertClick, AddressOf Me.AlertButton_Click
                     AddHandler .AlertClick, AddressOf Me.AlertButton_Click
                     If dias_dif >= -10 AndAlso dias_dif < 0 Then
-                        Dim alert As AlertInfo = New AlertInfo("Verificación del producto...", String.Format("Producto: {0} Quedan {1} días de servicio", sat_in.ProgramCode.ToUpper(), dias_dif))
+                        Dim alert As AlertInfo = New AlertInfo("Verificación del producto...", String.Format("Producto: {0} Quedan {1} días de servicio", sat_in.ProgramCode.ToUpper(), Math.Abs(dias_dif)))
                         alert.Tag = CLS_BitacoraInfo.eType.Error
                         MainAlertControl.Show(Me, alert)
                     End If

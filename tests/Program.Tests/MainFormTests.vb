@@ -44,6 +44,16 @@ Public Class MainFormTests
     End Sub
 
     <Fact>
+    Public Sub ProductNearExpiry_AlertsTheDaysLeft()
+        Run(Sub(form)
+            ' Load showed the alert while the rig answered dialogs, which may have closed it; show it again.
+            form.GetType().GetMethod("VerifyProductsSerialkey", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(form, Nothing)
+            Dim alert = Application.OpenForms.OfType(Of Alerter.AlertWindow)().Last()
+            Assert.Matches("^Producto: MFTPROD Quedan [45] días de servicio$", alert.Info.Text)
+        End Sub, moreRows:=Sub() TestDb.Exec("INSERT INTO TBL_PRODUCTOS (ProgramCode, ExpirationDate) VALUES ('MFTPROD', @p0)", Now.AddDays(5)))
+    End Sub
+
+    <Fact>
     Public Sub MenuClick_StartsTheOptionAndLogsIt_AndClosingLogsTheDisconnection()
         Run(Sub(form)
             SubMenu(form, "MFT Menu").ItemLinks.Single().PerformClick()
