@@ -75,7 +75,8 @@ Public NotInheritable Class HelpActions
             ' only known then.
             txt.Text = CStr(CallByName(dr(StringResources.a(680411196)), StringResources.a(680411165), CallType.Get))
             txt.Tag = dr(StringResources.a(680411136))
-        Catch
+        Catch ex As Exception
+            MessageBox.Show(String.Format("No se pudo completar la búsqueda: {0}", ex.Message))
         Finally
             dist.Dispose() : adapter.Dispose()
         End Try
@@ -100,7 +101,8 @@ Public NotInheritable Class HelpActions
             txt.Text = CStr(CallByName(dr(StringResources.a(680411196)), StringResources.a(680411165), CallType.Get))
             txt.Tag = dr(StringResources.a(680411136))
 
-        Catch
+        Catch ex As Exception
+            MessageBox.Show(String.Format("No se pudo completar la búsqueda: {0}", ex.Message))
         Finally
             c.Dispose() : adapter.Dispose()
         End Try
@@ -124,7 +126,8 @@ Public NotInheritable Class HelpActions
             txt.Text = CStr(CallByName(dr(StringResources.a(680411196)), StringResources.a(680411165), CallType.Get))
             txt.Tag = dr(StringResources.a(680411136))
 
-        Catch
+        Catch ex As Exception
+            MessageBox.Show(String.Format("No se pudo completar la búsqueda: {0}", ex.Message))
         Finally
             c.Dispose() : adapter.Dispose()
         End Try
@@ -241,7 +244,8 @@ Public NotInheritable Class HelpActions
             Else
                 MsgBox(StringResources.a(680412878))
             End If
-        Catch
+        Catch ex As Exception
+            MessageBox.Show(String.Format("No se pudo completar la búsqueda: {0}", ex.Message))
         End Try
     End Sub
 
@@ -309,10 +313,12 @@ Public NotInheritable Class HelpActions
                     End If
                 End If
             End If
-        Catch
-
+        Catch ex As Exception
+            ' The name may already be in the box: clear it with its code, as the branches above do.
+            If Not dr Is Nothing Then txt.Text = String.Empty : txt.Tag = String.Empty
+            MessageBox.Show(String.Format("No se pudo completar la búsqueda: {0}", ex.Message))
         Finally
-            ' Runs on every path, including the early exits and errors swallowed above.
+            ' Runs on every path, including the early exits and errors.
             dist.Dispose() : adapter.Dispose()
         End Try
 

@@ -246,7 +246,7 @@ Public NotInheritable Class MainForm
                     If Not sValue Is Nothing AndAlso IsNumeric(sValue) AndAlso CInt(sValue) > 0 Then
                         iId = CInt(sValue)
                         menuOption = New CLS_MENU_FILE().GetMenuOption(iId)
-                        SetProgramMessage(String.Format("Obteniendo {0}", menuOption.ShortDescription))
+                        SetProgramMessage(String.Format("Obteniendo {0}", menuOption?.ShortDescription))
                         If Not menuOption Is Nothing AndAlso menuOption.Id > 0 Then
                             option_exec.ExecuteOptionMenu(menuOption, CLS_Global.senERRORES_INTERNOS, 0)
                             Dim actionTypeBAL As New CLS_Bitacora
@@ -317,6 +317,7 @@ Public NotInheritable Class MainForm
                         Dim execution As New System.Diagnostics.Process()
                         execution.StartInfo = startRecord
                         execution.Start()
+                        execution.Dispose()
 
                     End If
                     no = Nothing
@@ -459,7 +460,7 @@ Public NotInheritable Class MainForm
             End If
 
             Dim menuOption As CLS_MenuOptionInfo = New CLS_MENU_FILE().GetMenuOption(option_menu_type)
-            SetProgramMessage(String.Format("Obteniendo {0}", menuOption.ShortDescription))
+            SetProgramMessage(String.Format("Obteniendo {0}", menuOption?.ShortDescription))
             If Not menuOption Is Nothing AndAlso menuOption.Id > 0 Then
                 option_exec.ExecuteOptionMenu(menuOption, CLS_Global.senERRORES_INTERNOS, 0)
             End If
@@ -504,8 +505,9 @@ Public NotInheritable Class MainForm
 
     ''' <summary>
     ''' Users whose initials are "Admin" (any letter case) skip the check. Everyone else gets up to
-    ''' two checks on the current project, and each failure opens the project switch form. After the
-    ''' second failure the application exits and False is returned, so Load skips InitData.
+    ''' two checks on the current project, and each failure opens the project switch form. The project
+    ''' picked after the second failure is checked once more; if it is refused too, the application
+    ''' exits and False is returned, so Load skips InitData.
     ''' </summary>
     Private Function ValidarPermisosDelProyecto() As Boolean
 
@@ -529,7 +531,7 @@ Public NotInheritable Class MainForm
                 intentos_de_acceso = intentos_de_acceso - 1
             Loop
 
-            If intentos_de_acceso <= 0 Then
+            If intentos_de_acceso <= 0 AndAlso Not proyect_permit.UserHasPermitionToProject(gUsuario.Iniciales, CONFIG.ProjectCode) Then
                 MessageBox.Show("No tienes permiso para administrar el proyecto actual. Se cerrará la aplicación")
                 Application.Exit()
                 Return False
@@ -619,43 +621,43 @@ Public NotInheritable Class MainForm
             Me.RibbonControl.Items.Clear()
             Me.RibbonControl.StatusBar.ItemLinks.Clear()
             Me.RibbonControl.StatusBar.ItemLinks.Add(Me.blblForma)
-            If Me.RibbonControl.Items.Contains(Me.blblForma) Then
+            If Not Me.RibbonControl.Items.Contains(Me.blblForma) Then
                 Me.RibbonControl.Items.Add(Me.blblForma)
             End If
             Me.RibbonControl.StatusBar.ItemLinks.Add(Me.blblVersion)
-            If Me.RibbonControl.Items.Contains(Me.blblVersion) Then
+            If Not Me.RibbonControl.Items.Contains(Me.blblVersion) Then
                 Me.RibbonControl.Items.Add(Me.blblVersion)
             End If
             Me.RibbonControl.StatusBar.ItemLinks.Add(Me.blblUsuario)
-            If Me.RibbonControl.Items.Contains(Me.blblUsuario) Then
+            If Not Me.RibbonControl.Items.Contains(Me.blblUsuario) Then
                 Me.RibbonControl.Items.Add(Me.blblUsuario)
             End If
             Me.RibbonControl.StatusBar.ItemLinks.Add(Me.blblProyecto)
-            If Me.RibbonControl.Items.Contains(Me.blblProyecto) Then
+            If Not Me.RibbonControl.Items.Contains(Me.blblProyecto) Then
                 Me.RibbonControl.Items.Add(Me.blblProyecto)
             End If
             Me.RibbonControl.StatusBar.ItemLinks.Add(Me.ProgramMessageBarStaticItem)
-            If Me.RibbonControl.Items.Contains(Me.ProgramMessageBarStaticItem) Then
+            If Not Me.RibbonControl.Items.Contains(Me.ProgramMessageBarStaticItem) Then
                 Me.RibbonControl.Items.Add(Me.ProgramMessageBarStaticItem)
             End If
             Me.RibbonControl.StatusBar.ItemLinks.Add(Me.MailboxBarStaticItem)
-            If Me.RibbonControl.Items.Contains(Me.MailboxBarStaticItem) Then
+            If Not Me.RibbonControl.Items.Contains(Me.MailboxBarStaticItem) Then
                 Me.RibbonControl.Items.Add(Me.MailboxBarStaticItem)
             End If
             Me.RibbonControl.StatusBar.ItemLinks.Add(Me.FlagsBarStaticItem)
-            If Me.RibbonControl.Items.Contains(Me.FlagsBarStaticItem) Then
+            If Not Me.RibbonControl.Items.Contains(Me.FlagsBarStaticItem) Then
                 Me.RibbonControl.Items.Add(Me.FlagsBarStaticItem)
             End If
             Me.RibbonControl.StatusBar.ItemLinks.Add(Me.ProgressBarEditItem)
-            If Me.RibbonControl.Items.Contains(Me.ProgressBarEditItem) Then
+            If Not Me.RibbonControl.Items.Contains(Me.ProgressBarEditItem) Then
                 Me.RibbonControl.Items.Add(Me.ProgressBarEditItem)
             End If
             Me.RibbonControl.StatusBar.ItemLinks.Add(Me.AlertBarStaticItem)
-            If Me.RibbonControl.Items.Contains(Me.AlertBarStaticItem) Then
+            If Not Me.RibbonControl.Items.Contains(Me.AlertBarStaticItem) Then
                 Me.RibbonControl.Items.Add(Me.AlertBarStaticItem)
             End If
             Me.RibbonControl.StatusBar.ItemLinks.Add(Me.ActualTimeBarStaticItem)
-            If Me.RibbonControl.Items.Contains(Me.ActualTimeBarStaticItem) Then
+            If Not Me.RibbonControl.Items.Contains(Me.ActualTimeBarStaticItem) Then
                 Me.RibbonControl.Items.Add(Me.ActualTimeBarStaticItem)
             End If
 
@@ -890,6 +892,7 @@ Public NotInheritable Class MainForm
                 imageBytes = btnRw(0).Item("Imagen")
                 Dim ms As MemoryStream = New MemoryStream(imageBytes, 0, imageBytes.Length)
                 ms.Write(imageBytes, 0, imageBytes.Length)
+                ms.Position = 0
                 optionImage = Drawing.Image.FromStream(ms)
             End If
 
@@ -1400,6 +1403,7 @@ Public NotInheritable Class MainForm
             If Not frm_config.GetUserShortcut Is Nothing Then
                 GetShortcutConfiguration()
             End If
+            frm_config.Dispose()
         Catch ex As Exception
             MessageBox.Show(String.Format("No ha sido posible desplegar forma de acceso directo. Ha ocurrido el siguiente error: {0}", ex.Message))
         End Try

@@ -151,7 +151,7 @@ Public NotInheritable Class MenuLevel
 
 		Dim sqlText As String
 
-		ReDim items(0)
+		ReDim items(-1)
 
 		sqlText = "SELECT * FROM TBLCAMPANYES WHERE CAMPANYAID=" & cm_CampanyaId & ""
 
@@ -262,7 +262,7 @@ Public NotInheritable Class MenuLevel
 				End If
 			End If
 
-			Call InsertMenuEntry(CInt(IIf(SeparaTaules = 1, 4, 3)), "WHERE taula='" & sqlText, sTableId, sqlText, menuId, TipusTable)
+			Return InsertMenuEntry(CInt(IIf(SeparaTaules = 1, 4, 3)), "WHERE taula=@taula", sTableId, sqlText, menuId, TipusTable, New MySqlConnector.MySqlParameter("@taula", sqlText))
 		Catch expt As Exception
 
 			MessageBox.Show("Ha succeït el següent error en agafar l'últim ID de PolissaAmpliada: " + expt.Message)
@@ -277,6 +277,8 @@ Public NotInheritable Class MenuLevel
 			Dim sqlText As String = String.Empty
 			If lastPolId >= 0 Then
 				sqlText = sqlText & "DELETE FROM DADESAMP WHERE POLISSAID=" & lastPolId & " AND CAMPANYAID=" & Me.parentId & vbCrLf
+			Else
+				Return 0
 			End If
 
 			Return SqlHelper.ExecuteNonQuery(sqlText, CONFIG.CONN_STRING_SIST)
@@ -348,10 +350,10 @@ Public NotInheritable Class MenuLevel
 
 	End Function
 
-	Public Function InsertMenuEntry(ByVal LastPolId As Integer, ByVal bussinesEntityName As String, ByVal pTaula As Integer, ByVal pTaulaNom As String, ByVal pTipusTaula As Integer, ByVal pSeqColId As Integer) As Integer
+	Public Function InsertMenuEntry(ByVal LastPolId As Integer, ByVal bussinesEntityName As String, ByVal pTaula As Integer, ByVal pTaulaNom As String, ByVal pTipusTaula As Integer, ByVal pSeqColId As Integer, ByVal ParamArray parameters() As MySqlConnector.MySqlParameter) As Integer
 		Try
 
-			Dim status As Integer = SqlHelper.ExecuteNonQuery("" & Me.parentId & "" & Me.menuCode & "" & pTaula & "" & pTaulaNom & "" & pTipusTaula & vbCrLf & LastPolId & "" & LORVAVEX.PROCNASA.[GLOBAL].gUsuario.Iniciales & "" & bussinesEntityName & "" & pSeqColId & "", CONFIG.CONN_STRING_SIST)
+			Dim status As Integer = SqlHelper.ExecuteNonQuery("" & Me.parentId & "" & Me.menuCode & "" & pTaula & "" & pTaulaNom & "" & pTipusTaula & vbCrLf & LastPolId & "" & LORVAVEX.PROCNASA.[GLOBAL].gUsuario.Iniciales & "" & bussinesEntityName & "" & pSeqColId & "", CONFIG.CONN_STRING_SIST, parameters)
 			Return status
 
 		Catch expt As Exception

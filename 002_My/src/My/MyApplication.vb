@@ -140,7 +140,7 @@ Namespace My
 
                             If Not IO.File.Exists(StringResources.GetString(680399569)) Then
                                 ' AppendText creates the file when it does not exist.
-                                IO.File.AppendText(StringResources.GetString(680399569))
+                                IO.File.AppendText(StringResources.GetString(680399569)).Close()
                             End If
 
                             Dim current_usr_info As LORVAVEX.PROCNASA.EntityObjects.CLS_ADUser_Info =
