@@ -262,7 +262,7 @@ Public NotInheritable Class MenuLevel
 				End If
 			End If
 
-			Return InsertMenuEntry(CInt(IIf(SeparaTaules = 1, 4, 3)), "WHERE taula=@taula", sTableId, sqlText, menuId, TipusTable, New MySqlConnector.MySqlParameter("@taula", sqlText))
+			Return InsertMenuEntry(CInt(IIf(SeparaTaules = 1, 4, 3)), "WHERE taula=@taula ", sTableId, "@taula ", menuId, TipusTable, New MySqlConnector.MySqlParameter("@taula", sqlText))
 		Catch expt As Exception
 
 			MessageBox.Show("Ha succeït el següent error en agafar l'últim ID de PolissaAmpliada: " + expt.Message)
