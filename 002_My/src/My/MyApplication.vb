@@ -1,8 +1,6 @@
 Namespace My
     Partial Class MyApplication
 
-        ' VerifyNetworkAvailability
-        ' 1. Verify Network Availability
         Private Sub MyApplication_NetworkAvailabilityChanged(ByVal sender As Object, ByVal e As Microsoft.VisualBasic.Devices.NetworkAvailableEventArgs) Handles Me.NetworkAvailabilityChanged
             ' This only fires when availability changes. Regaining the network shows nothing.
             If Not (e.IsNetworkAvailable) Then
@@ -190,8 +188,7 @@ Namespace My
         ''' closes after this message. This event is only raised when no debugger is attached.
         ''' </summary>
         Private Sub MyApplication_UnhandledException(sender As Object, e As ApplicationServices.UnhandledExceptionEventArgs) Handles Me.UnhandledException
-            Dim ysfg As DialogResult
-            ysfg = MessageBox.Show(String.Format(StringResources.GetString(680399823), e.Exception.Message, StringResources.GetString(680415165), e.Exception.StackTrace))
+            MessageBox.Show(String.Format(StringResources.GetString(680399823), e.Exception.Message, StringResources.GetString(680415165), e.Exception.StackTrace))
         End Sub
     End Class
 End Namespace
