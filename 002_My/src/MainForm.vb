@@ -33,7 +33,7 @@ Public NotInheritable Class MainForm
     Dim option_exec As LORVAVEX.MINETRA.WinForms.Estuder.CLS_EXEC_MENU_OPTIONS
     Dim menu_permitions As CLS_MenuPermitions
     Dim oMenu As CLS_MENU
-    Private c_Eestuder_configuration_info As CLS_EstuderConfigurationInfo
+    Private c_estuder_configuration_info As CLS_EstuderConfigurationInfo
     Private c_client_configuration As CLS_ClientConfiguration
 
     ''' <summary>
@@ -298,10 +298,10 @@ Public NotInheritable Class MainForm
             Try
 
                 If Not sender Is Nothing AndAlso Not sender.Tag Is Nothing Then
-                    Dim no As ShortcutInfo = sender.Tag
-                    SetProgramMessage(String.Format("Obteniendo {0}", no.Name))
-                    If no.GetMenuId > 0 Then
-                        menuId = no.GetMenuId
+                    Dim shortcut As ShortcutInfo = sender.Tag
+                    SetProgramMessage(String.Format("Obteniendo {0}", shortcut.Name))
+                    If shortcut.GetMenuId > 0 Then
+                        menuId = shortcut.GetMenuId
                         menuOption = New CLS_MENU_FILE().GetMenuOption(menuId)
 
                         If Not menuOption Is Nothing AndAlso menuOption.Id > 0 Then
@@ -310,17 +310,16 @@ Public NotInheritable Class MainForm
                             actionTypeBAL.PushBitacora(gUsuario.ID, CLS_BitacoraInfo.eType.Movimiento_Menu, String.Format("Selección de opción de menu: {0}", e.Link.Caption))
                         End If
 
-                    ElseIf Not System.IO.File.Exists(no.ExePath) Then
-                        MessageBox.Show(String.Format("No se ha encontrado el archivo ejecutable: {0}", Trim(no.ExePath)))
+                    ElseIf Not System.IO.File.Exists(shortcut.ExePath) Then
+                        MessageBox.Show(String.Format("No se ha encontrado el archivo ejecutable: {0}", Trim(shortcut.ExePath)))
                     Else
-                        Dim startRecord As System.Diagnostics.ProcessStartInfo = New System.Diagnostics.ProcessStartInfo(no.ExePath)
+                        Dim startRecord As System.Diagnostics.ProcessStartInfo = New System.Diagnostics.ProcessStartInfo(shortcut.ExePath)
                         Dim execution As New System.Diagnostics.Process()
                         execution.StartInfo = startRecord
                         execution.Start()
                         execution.Dispose()
 
                     End If
-                    no = Nothing
                 End If
             Catch ex As Exception
                 MessageBox.Show(String.Format("No se pudo activar la opción de menú: {0}", ex.Message))
@@ -480,11 +479,7 @@ Public NotInheritable Class MainForm
         Try
 
             Me.AlertControl = Me.CtrL_Alertas1
-            Dim o_alertas As CLS_AlertasConfigBAL
-            o_alertas = New CLS_AlertasConfigBAL
-            Dim Alertas As New List(Of CLS_AlertasConfigInfo)
-
-            Alertas = o_alertas.VerifyNewAlerts
+            Dim Alertas As List(Of CLS_AlertasConfigInfo) = New CLS_AlertasConfigBAL().VerifyNewAlerts
 
             If Not Alertas Is Nothing AndAlso Alertas.Count >= 1 Then
                 With Me.CtrL_Alertas1
@@ -737,7 +732,6 @@ Public NotInheritable Class MainForm
     ''' deep: top-level submenus holding option buttons.
     ''' </summary>
     Private Sub CreateMenuSubItems(ByVal menu_table As DataTable, ByVal image_table As DataTable, ByVal parent As Integer, ByVal item_container As Object)
-        Dim btnItem As BarButtonItem
         Dim btnRow As DataRow
         Dim intId As Integer
         Dim bSmtItem As BarSubItem
@@ -788,14 +782,13 @@ Public NotInheritable Class MainForm
                                     Call Me.CreateMenuSubItems(menu_table, image_table, btnRow.Item("ID_Menu"), bSmtItem)
                                 Else
                                     obtItem = New BarButtonItem
-                                    btnItem = obtItem
-                                    btnItem.Id = intId + 1000
-                                    btnItem.Name = String.Format("AbBtnName{0}", btnRow("ID_Menu").ToString.Trim)
-                                    btnItem.Caption = String.Format("{0}  {1}", chCounter, btnRow("Opción").ToString.Trim)
-                                    btnItem.Description = btnRow("Help").ToString.Trim
-                                    btnItem.Tag = intId
-                                    btnItem.ButtonStyle = BarButtonStyle.Default
-                                    btnItem.AllowRightClickInMenu = False
+                                    obtItem.Id = intId + 1000
+                                    obtItem.Name = String.Format("AbBtnName{0}", btnRow("ID_Menu").ToString.Trim)
+                                    obtItem.Caption = String.Format("{0}  {1}", chCounter, btnRow("Opción").ToString.Trim)
+                                    obtItem.Description = btnRow("Help").ToString.Trim
+                                    obtItem.Tag = intId
+                                    obtItem.ButtonStyle = BarButtonStyle.Default
+                                    obtItem.AllowRightClickInMenu = False
                                     image = Me.GetOptionImage(intId)
                                     If Not image Is Nothing Then
                                         ' The new image goes at the current end of each
@@ -803,19 +796,18 @@ Public NotInheritable Class MainForm
                                         ' gets index 32.
                                         row_index = Me.LargeImage.Images.Count
                                         Me.LargeImage.AddImage(image)
-                                        btnItem.LargeImageIndex = row_index
+                                        obtItem.LargeImageIndex = row_index
                                         row_index = Me.SmallImageStatus.Images.Count
                                         Me.SmallImageStatus.AddImage(image)
-                                        btnItem.ImageIndex = row_index
+                                        obtItem.ImageIndex = row_index
                                     Else
                                         ' Index 29 in LargeImage and index 10 in SmallImageStatus
                                         ' are both the "unknow.ico" entries set up by the
                                         ' designer.
-                                        btnItem.LargeImageIndex = 29
-                                        btnItem.ImageIndex = 10
+                                        obtItem.LargeImageIndex = 29
+                                        obtItem.ImageIndex = 10
                                     End If
                                     AddHandler obtItem.ItemClick, AddressOf Me.MenuItem_Click
-                                    btnItem = Nothing
                                     Me.RibbonControl.Items.Add(obtItem)
                                     If GetType(DevExpress.XtraBars.Ribbon.ApplicationMenu).Equals(item_container.GetType()) Then
                                         DirectCast(item_container, DevExpress.XtraBars.Ribbon.ApplicationMenu).ItemLinks.Add(obtItem)
@@ -1013,21 +1005,17 @@ Public NotInheritable Class MainForm
     ''' numeric Tag equals opcId, or Nothing.
     ''' </summary>
     Private Function GetMenuButton(ByVal opcId As Integer) As DevExpress.XtraBars.BarButtonItem
-        Dim obj As Object
         Dim btn As DevExpress.XtraBars.BarButtonItem
         Dim result As DevExpress.XtraBars.BarButtonItem = Nothing
 
         Try
 
             For Each oc In Me.RibbonControl.Items
-                obj = oc
-                If GetType(DevExpress.XtraBars.BarButtonItem).Equals(obj.GetType()) Then
-                    btn = DirectCast(obj, DevExpress.XtraBars.BarButtonItem)
+                If GetType(DevExpress.XtraBars.BarButtonItem).Equals(oc.GetType()) Then
+                    btn = DirectCast(oc, DevExpress.XtraBars.BarButtonItem)
                     If Not btn.Tag Is Nothing AndAlso IsNumeric(btn.Tag) AndAlso CInt(btn.Tag) = opcId Then
-                        result = DirectCast(obj, DevExpress.XtraBars.BarButtonItem)
+                        result = btn
                         Exit For
-                    Else
-                        btn = Nothing
                     End If
                 End If
 
@@ -1043,14 +1031,12 @@ Public NotInheritable Class MainForm
     ''' first match wins. The code "NOM" would also match "A  NOMINA".
     ''' </summary>
     Private Function GetMenuSubItem(ByVal OPC_val As String) As BarSubItem
-        Dim obj As Object
         Dim smt As BarSubItem
         smt = Nothing
 
         For Each oc In Me.RibbonControl.Items
-            obj = oc
-            If GetType(BarSubItem).Equals(obj.GetType()) AndAlso InStr(DirectCast(obj, BarSubItem).Caption.Trim.ToUpper, "  " & OPC_val.Trim.ToUpper) > 0 Then
-                smt = DirectCast(obj, BarSubItem)
+            If GetType(BarSubItem).Equals(oc.GetType()) AndAlso InStr(DirectCast(oc, BarSubItem).Caption.Trim.ToUpper, "  " & OPC_val.Trim.ToUpper) > 0 Then
+                smt = DirectCast(oc, BarSubItem)
                 Exit For
             End If
         Next
@@ -1123,20 +1109,15 @@ Public NotInheritable Class MainForm
 
                 Dim project_bal As New LORVAVEX.MINETRA.CoreFoundation.Chk_Net.BusinessLayer.CLS_Project
 
-                Dim hv_form As LORVAVEX.MINETRA.WinForms.Estuder.Forms.xESP110011
-                hv_form = ver_form
-
                 Try
-                    hv_form.Projects = project_bal.DeserializeProjects()
+                    ver_form.Projects = project_bal.DeserializeProjects()
                 Catch ex As Exception
                     'No es necesario dar aviso al intentar deserializar una lista null de proyectos. La configuración vendrá nula la primera vez
                 End Try
 
-                If hv_form.ShowDialog() = DialogResult.OK AndAlso Not hv_form.SelectedProject Is Nothing Then
-                    ChangeToProject(hv_form.SelectedProject)
+                If ver_form.ShowDialog() = DialogResult.OK AndAlso Not ver_form.SelectedProject Is Nothing Then
+                    ChangeToProject(ver_form.SelectedProject)
                 End If
-
-                hv_form = Nothing
 
             End Using
 
@@ -1268,9 +1249,9 @@ Public NotInheritable Class MainForm
             Me.Cursor = Cursors.WaitCursor
 
             Me.c_client_configuration = New CLS_ClientConfiguration
-            Me.c_Eestuder_configuration_info = Me.c_client_configuration.GetConfig()
+            Me.c_estuder_configuration_info = Me.c_client_configuration.GetConfig()
 
-            If String.IsNullOrEmpty(Me.c_Eestuder_configuration_info.ClientName) Then
+            If String.IsNullOrEmpty(Me.c_estuder_configuration_info.ClientName) Then
                 Dim frm_wizard As LORVAVEX.MINETRA.WinForms.Estuder.Forms.xESC320010
                 frm_wizard = New LORVAVEX.MINETRA.WinForms.Estuder.Forms.xESC320010
             End If
