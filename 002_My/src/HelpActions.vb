@@ -15,7 +15,7 @@ Public NotInheritable Class HelpActions
         ElseIf command = StringResources.a(680416516) Then
             Call F4xSpeciality(control)
         ElseIf command = StringResources.a(680416464) Then
-            Call f4x_reportas(control)
+            Call f4x_reports(control)
         ElseIf command = StringResources.a(680416457) Then
             Call F4xSubsidiary_(control)
         ElseIf command = StringResources.a(680416573) Then
@@ -44,7 +44,7 @@ Public NotInheritable Class HelpActions
             ElseIf command = StringResources.a(680412086) Then
                 CLS_BasicHelps.OLAPCubeHelp(control)
             ElseIf command = StringResources.a(680412069) Then
-                CLSToGeneric(control)
+                F4xPolicy(control)
             ElseIf dialog.ShowDialog = System.Windows.Forms.DialogResult.OK Then
                 txt.Text = dialog.FileName
             End If
@@ -136,7 +136,6 @@ Public NotInheritable Class HelpActions
     Private Shared Sub F4xImportTemplates(ByRef txt As TextBox)
         Dim dr As DataRow
         Dim ex As Exception
-        Dim dt As New DataTable
         Try
             ' This list comes from the business layer rather than a query, so no connection is
             ' opened. Both values are trimmed before use.
@@ -227,11 +226,10 @@ Public NotInheritable Class HelpActions
     ''' <summary>
     ''' When the report list is missing or empty, a message is shown instead of opening the picker.
     ''' </summary>
-    Private Shared Sub f4x_reportas(ByRef txt As TextBox)
+    Private Shared Sub f4x_reports(ByRef txt As TextBox)
         Dim dt As DataTable
         Dim dr As DataRow
         Try
-            dt = New DataTable
             dt = LORVAVEX.MINETRA.CoreFoundation.eBook.CLS_Reportes.getAllReports()
             If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
                 'busqueda
@@ -414,10 +412,9 @@ Public NotInheritable Class HelpActions
     ''' Values are trimmed before they fill the box. Errors are shown with the same message as the
     ''' import template lookup.
     ''' </summary>
-    Private Shared Sub CLSToGeneric(ByRef txt As TextBox)
+    Private Shared Sub F4xPolicy(ByRef txt As TextBox)
         Dim dr As DataRow
         Dim ex As Exception
-        Dim dt As New DataTable
         Try
             'busqueda
             dr = Funciones.ayudaF4x_(New LORVAVEX.MINETRA.CoreFoundation.eBook.BusinessLayer.InternalBooks.CLS_PolicyBAL().GetSimpleHelpTable, txt.Text, StringResources.a(680412650), StringResources.a(680412898), StringResources.a(680411171), StringResources.a(680412869), StringResources.a(680413750))
