@@ -7,15 +7,15 @@ Public NotInheritable Class MenuLevel
 	Private items() As MenuItem
 	Private itemCount As Integer
 	Private position As Integer
-	Private parentId As Integer
-	Private menuCode As String
+	Private campaignId As Integer
+	Private campaignDescription As String
 	Private levels() As Integer
 	Private sortOrders() As Integer
 	Private activeFlags() As Integer
 	Private names() As String
 	Private kinds() As Integer
 	Private timestamps() As Date
-	Private urls() As String
+	Private descriptions() As String
 	Private labels() As String
 	Private primaryCount As Integer
 	Private secondaryCount As Integer
@@ -26,20 +26,20 @@ Public NotInheritable Class MenuLevel
 		Call ListaUltimaCampanya(CInt(fCampanyaId))
 	End Sub
 
-	Public Function GetParentId() As Integer
-		Return parentId
+	Public Function GetCampaignId() As Integer
+		Return campaignId
 	End Function
 
-	Public Sub SetParentId(ByVal value As Integer)
-		parentId = value
+	Public Sub SetCampaignId(ByVal value As Integer)
+		campaignId = value
 	End Sub
 
-	Public Function GetMenuCode() As String
-		Return menuCode
+	Public Function GetCampaignDescription() As String
+		Return campaignDescription
 	End Function
 
-	Public Sub SetMenuCode(ByVal value As String)
-		menuCode = value
+	Public Sub SetCampaignDescription(ByVal value As String)
+		campaignDescription = value
 	End Sub
 
 	Public Function GetPosition() As Integer
@@ -90,12 +90,12 @@ Public NotInheritable Class MenuLevel
 		names = value
 	End Sub
 
-	Public Function GetUrls() As String()
-		Return urls
+	Public Function GetDescriptions() As String()
+		Return descriptions
 	End Function
 
-	Public Sub SetUrls(ByVal value() As String)
-		urls = value
+	Public Sub SetDescriptions(ByVal value() As String)
+		descriptions = value
 	End Sub
 
 	Public Function GetLabels() As String()
@@ -170,10 +170,10 @@ Public NotInheritable Class MenuLevel
 			End If
 
 
-			Me.menuCode = CStr(dt.Rows(0)("DESCRIPCIO"))
+			Me.campaignDescription = CStr(dt.Rows(0)("DESCRIPCIO"))
 
 			'Carreguem la llista de camps
-			Me.parentId = cm_CampanyaId
+			Me.campaignId = cm_CampanyaId
 			Me.SetPosition(CInt(IIf(IsDBNull(dt.Rows(0)("MAXCOLORDER")), 0, dt.Rows(0)("MAXCOLORDER"))))
 			For i = 1 To Me.itemCount
 
@@ -183,7 +183,7 @@ Public NotInheritable Class MenuLevel
 				ReDim Preserve Me.names(i - 1)
 				ReDim Preserve Me.kinds(i - 1)
 				ReDim Preserve Me.timestamps(i - 1)
-				ReDim Preserve Me.urls(i - 1)
+				ReDim Preserve Me.descriptions(i - 1)
 				ReDim Preserve Me.labels(i - 1)
 
 
@@ -192,7 +192,7 @@ Public NotInheritable Class MenuLevel
 				items(i - 1) = item
 
 				Me.names(i - 1) = dt.Rows(i - 1)("CAMPANYANOM").ToString.Trim()
-				Me.urls(i - 1) = dt.Rows(i - 1)("DESCRIPCIO").ToString.Trim
+				Me.descriptions(i - 1) = dt.Rows(i - 1)("DESCRIPCIO").ToString.Trim
 				Me.labels(i - 1) = dt.Rows(i - 1)("TITOL").ToString.Trim
 				sortOrders(i - 1) = CInt(IIf(IsDBNull(dt.Rows(i - 1)("COLORDER")), 0, dt.Rows(i - 1)("COLORDER")))
 
@@ -220,12 +220,12 @@ Public NotInheritable Class MenuLevel
 	End Sub
 
 
-	Public Function GetKindLabel(ByVal menuId As Integer) As String
-		If Me.kinds(menuId) = 0 Then
+	Public Function GetKindLabel(ByVal index As Integer) As String
+		If Me.kinds(index) = 0 Then
 			Return " AND coberturaId=0 AND (PreguntaId is not null AND PreguntaID<>0)"
-		ElseIf Me.kinds(menuId) = 1 Then
+		ElseIf Me.kinds(index) = 1 Then
 			Return "Polissa"
-		ElseIf Me.kinds(menuId) = 2 Then
+		ElseIf Me.kinds(index) = 2 Then
 			Return "Assegurança"
 		Else
 			Return " AND (PreguntaId is not null AND PreguntaID = 0)"
@@ -248,9 +248,9 @@ Public NotInheritable Class MenuLevel
 				TipusTableName = "Assegurança"
 			End If
 
-			Dim sqlTextTipus_1 As String = "SELECT * FROM TBLCAMPANYACAMP WHERE TIPUSEVENTOID=" & TipusEvento & " AND CAMPANYAID=" & Me.parentId & " AND SEQCOLID=" & sTableId & " AND MENUID=" & menuId & vbCrLf
+			Dim sqlTextTipus_1 As String = "SELECT * FROM TBLCAMPANYACAMP WHERE TIPUSEVENTOID=" & TipusEvento & " AND CAMPANYAID=" & Me.campaignId & " AND SEQCOLID=" & sTableId & " AND MENUID=" & menuId & vbCrLf
 
-			Dim sqlText2 = sqlTextTipus_1 & "" & Me.parentId & " AND SEQCOLID=" & sTableId & " AND MENUID=" & menuId & vbCrLf
+			Dim sqlText2 = sqlTextTipus_1 & "" & Me.campaignId & " AND SEQCOLID=" & sTableId & " AND MENUID=" & menuId & vbCrLf
 			dt = SqlHelper.ExecuteDatatable(sqlText2, CONFIG.CONN_STRING_SIST)
 
 			If Not dt Is Nothing Then
@@ -276,7 +276,7 @@ Public NotInheritable Class MenuLevel
 		Try
 			Dim sqlText As String = String.Empty
 			If lastPolId >= 0 Then
-				sqlText = sqlText & "DELETE FROM DADESAMP WHERE POLISSAID=" & lastPolId & " AND CAMPANYAID=" & Me.parentId & vbCrLf
+				sqlText = sqlText & "DELETE FROM DADESAMP WHERE POLISSAID=" & lastPolId & " AND CAMPANYAID=" & Me.campaignId & vbCrLf
 			Else
 				Return 0
 			End If
@@ -292,12 +292,12 @@ Public NotInheritable Class MenuLevel
 	Public Sub ResetMenu()
 		Try
 
-			Dim sqlText As String = "SELECT * FROM TBLCAMPANYACAMP WHERE TIPUSEVENTOID=" & 0 & " AND CAMPANYAID=" & Me.parentId & vbCrLf
+			Dim sqlText As String = "SELECT * FROM TBLCAMPANYACAMP WHERE TIPUSEVENTOID=" & 0 & " AND CAMPANYAID=" & Me.campaignId & vbCrLf
 
-			sqlText = sqlText & "DELETE FROM CampanyaQuestions WHERE CampanyaId = " & Me.parentId & vbCrLf
+			sqlText = sqlText & "DELETE FROM CampanyaQuestions WHERE CampanyaId = " & Me.campaignId & vbCrLf
 			Call SqlHelper.ExecuteNonQuery(sqlText, CONFIG.CONN_STRING_SIST)
 
-			Call InsertMenuEntry(5, "" & Me.menuCode, 0, String.Empty, 0, 0)
+			Call InsertMenuEntry(5, "" & Me.campaignDescription, 0, String.Empty, 0, 0)
 
 		Catch expt As Exception
 
@@ -309,11 +309,11 @@ Public NotInheritable Class MenuLevel
 	Public Function SaveItems() As Integer
 		Try
 
-			Dim sqlText As String = "" & Me.menuCode & "" & LORVAVEX.PROCNASA.[GLOBAL].gUsuario.Iniciales & ""
+			Dim sqlText As String = "" & Me.campaignDescription & "" & LORVAVEX.PROCNASA.[GLOBAL].gUsuario.Iniciales & ""
 			Dim nTables As Integer = Me.items.Length
 			Dim sqlText2 As String
 			For i As Integer = 1 To nTables
-				sqlText2 = sqlText & "" & Me.items(i - 1).GetMenuInfo().MenuId & "" & Me.items(i - 1).GetMenuInfo().LongDescription & "" & i & "" & Me.urls(i - 1) & ""
+				sqlText2 = sqlText & "" & Me.items(i - 1).GetMenuInfo().MenuId & "" & Me.items(i - 1).GetMenuInfo().LongDescription & "" & i & "" & Me.descriptions(i - 1) & ""
 				sqlText = sqlText2
 			Next i
 
@@ -328,7 +328,7 @@ Public NotInheritable Class MenuLevel
 	Public Function SaveChildItems() As Integer
 		Try
 
-			Dim sqlText As String = "" & Me.menuCode & "" & Me.GetParentId() & "" & Me.GetParentId() & vbCrLf
+			Dim sqlText As String = "" & Me.campaignDescription & "" & Me.GetCampaignId() & "" & Me.GetCampaignId() & vbCrLf
 
 			Dim nTables As Integer = Me.items.Length
 
@@ -336,7 +336,7 @@ Public NotInheritable Class MenuLevel
 
 			For i As Integer = 1 To nTables
 
-				sqlText2 = sqlText & "" & Me.GetParentId() & vbCrLf & Me.items(i - 1).GetMenuInfo().MenuId & "" & Me.items(i - 1).GetMenuInfo().LongDescription & "" & i & "" & Me.urls(i - 1) & ""
+				sqlText2 = sqlText & "" & Me.GetCampaignId() & vbCrLf & Me.items(i - 1).GetMenuInfo().MenuId & "" & Me.items(i - 1).GetMenuInfo().LongDescription & "" & i & "" & Me.descriptions(i - 1) & ""
 				sqlText = sqlText2
 
 			Next i
@@ -353,7 +353,7 @@ Public NotInheritable Class MenuLevel
 	Public Function InsertMenuEntry(ByVal LastPolId As Integer, ByVal bussinesEntityName As String, ByVal pTaula As Integer, ByVal pTaulaNom As String, ByVal pTipusTaula As Integer, ByVal pSeqColId As Integer, ByVal ParamArray parameters() As MySqlConnector.MySqlParameter) As Integer
 		Try
 
-			Dim status As Integer = SqlHelper.ExecuteNonQuery("" & Me.parentId & "" & Me.menuCode & "" & pTaula & "" & pTaulaNom & "" & pTipusTaula & vbCrLf & LastPolId & "" & LORVAVEX.PROCNASA.[GLOBAL].gUsuario.Iniciales & "" & bussinesEntityName & "" & pSeqColId & "", CONFIG.CONN_STRING_SIST, parameters)
+			Dim status As Integer = SqlHelper.ExecuteNonQuery("" & Me.campaignId & "" & Me.campaignDescription & "" & pTaula & "" & pTaulaNom & "" & pTipusTaula & vbCrLf & LastPolId & "" & LORVAVEX.PROCNASA.[GLOBAL].gUsuario.Iniciales & "" & bussinesEntityName & "" & pSeqColId & "", CONFIG.CONN_STRING_SIST, parameters)
 			Return status
 
 		Catch expt As Exception
@@ -365,7 +365,7 @@ Public NotInheritable Class MenuLevel
 	Public Function LoadChildTable() As DataTable
 
 		Try
-			Dim sqlText As String = "" & Me.parentId & ""
+			Dim sqlText As String = "" & Me.campaignId & ""
 			Dim dt As DataTable
 			dt = SqlHelper.ExecuteDatatable(sqlText, CONFIG.CONN_STRING_SIST)
 			Return dt
@@ -379,7 +379,7 @@ Public NotInheritable Class MenuLevel
 	Public Function UpdateRecord(ByVal nomTable As String, ByVal pTipusTaula As Integer, ByVal pSeqColId As Integer) As Integer
 
 		Try
-			Dim status As Integer = SqlHelper.ExecuteNonQuery("" & nomTable & "" & Me.parentId & "" & pTipusTaula & " AND MENUID=" & pSeqColId & vbCrLf, CONFIG.CONN_STRING_SIST)
+			Dim status As Integer = SqlHelper.ExecuteNonQuery("" & nomTable & "" & Me.campaignId & "" & pTipusTaula & " AND MENUID=" & pSeqColId & vbCrLf, CONFIG.CONN_STRING_SIST)
 			Return status
 
 		Catch expt As Exception

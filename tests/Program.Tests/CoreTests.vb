@@ -53,7 +53,7 @@ Public Class CoreTests
             ' The given SQL of MenuLevel runs on the shipped schema through the configuration.
             Dim level As New MenuLevel("99101")
             Assert.Equal(2, level.GetItemCount())
-            Assert.Equal("Campaña", level.GetMenuCode())
+            Assert.Equal("Campaña", level.GetCampaignDescription())
             Assert.Equal(4, level.GetPosition())
             Assert.Equal({11, 12}, level.GetItems().Select(Function(item) item.GetMenuInfo().MenuId))
             Assert.Equal({"Uno", "Dos"}, level.GetNames())
